@@ -114,6 +114,9 @@ Public Class frmDiskPutReports
     Private Sub CmdClose_Click(sender As System.Object, e As System.EventArgs) Handles CmdClose.Click
         Me.Close()
     End Sub
+    Private Sub CmdStop_Click(sender As System.Object, e As System.EventArgs) Handles CmdStop.Click
+        mbolStop = True
+    End Sub
     Private Sub cmdRef_Click(sender As Object, e As EventArgs) Handles cmdRef.Click
         Dim strFolder As String = TxtFolder.Text.Trim
         If strFolder.Length = 0 Then
@@ -245,7 +248,7 @@ Public Class frmDiskPutReports
     ''' <remarks></remarks>
     Private Sub TxtFolder_DragDrop(sender As Object, e As DragEventArgs) Handles TxtFolder.DragDrop
         Dim files() As String = CType(e.Data.GetData(DataFormats.FileDrop), String())
-        Dim objAttribute As System.IO.FileAttributes = System.IO.File.GetAttributes("C:\")
+        Dim objAttribute As System.IO.FileAttributes = System.IO.FileAttributes.Normal
         Dim strMsg As String = "ファイルは追加できません."
         Dim intRet As Integer = 0
         Application.DoEvents()
