@@ -647,6 +647,11 @@ Public Class frmDiskPutReports
                                 If (strSpritBuffers.Length = 5) Or (strSpritBuffers.Length = 6) Then
                                     If strSpritBuffers.Length = 6 Then
                                         strCompuerName = strSpritBuffers(CIDX_Computer)
+                                        CIDX_Day = 1
+                                        CIDX_Drive = 2
+                                        CIDX_Type = 3
+                                        CIDX_Free = 4
+                                        CIDX_Volume = 5
                                     Else
                                         '空項目を除く
                                         CIDX_Day = 0
@@ -803,7 +808,7 @@ Public Class frmDiskPutReports
         GridIni(objGrid)
 
         Try
-            objGrid.DataSource = ""
+            objGrid.DataSource = Nothing
             If objGrid.Rows.Count > 0 Then
                 objGrid.Rows.Clear()
             End If
@@ -973,7 +978,7 @@ Public Class frmDiskPutReports
         GridIni(objGrid)
 
         Try
-            objGrid.DataSource = ""
+            objGrid.DataSource = Nothing
             If objGrid.Rows.Count > 0 Then
                 objGrid.Rows.Clear()
             End If

@@ -154,6 +154,15 @@ Namespace Global.Microsoft.Office.Interop.Excel
                 objCell.Value = objValue
             End If
         End Sub
+        'whole columns, rows or the sheet are styled as such, not cell by cell
+        Private ReadOnly Property Style As ClosedXML.Excel.IXLStyle
+            Get
+                If Cells.IsEntireSheet Then Return Sheet.Sheet.Style
+                If Cells.IsEntireColumn Then Return Sheet.Sheet.Columns(Cells.FirstColumn.ColumnNumber, Cells.LastColumn.ColumnNumber).Style
+                If Cells.IsEntireRow Then Return Sheet.Sheet.Rows(Cells.FirstRow.RowNumber, Cells.LastRow.RowNumber).Style
+                Return Cells.Style
+            End Get
+        End Property
         Public Sub [Select]()
             Sheet.App.Selection = Me
         End Sub
@@ -175,22 +184,22 @@ Namespace Global.Microsoft.Office.Interop.Excel
         End Property
         Public ReadOnly Property Font As Font
             Get
-                Return New Font(Cells.Style)
+                Return New Font(Style)
             End Get
         End Property
         Public ReadOnly Property Interior As Interior
             Get
-                Return New Interior(Cells.Style)
+                Return New Interior(Style)
             End Get
         End Property
         Public ReadOnly Property Borders As Borders
             Get
-                Return New Borders(Cells.Style)
+                Return New Borders(Style)
             End Get
         End Property
         Public WriteOnly Property HorizontalAlignment As XlHAlign
             Set(value As XlHAlign)
-                If value = XlHAlign.xlHAlignCenter Then Cells.Style.Alignment.Horizontal = ClosedXML.Excel.XLAlignmentHorizontalValues.Center
+                If value = XlHAlign.xlHAlignCenter Then Style.Alignment.Horizontal = ClosedXML.Excel.XLAlignmentHorizontalValues.Center
             End Set
         End Property
         Public WriteOnly Property NumberFormatLocal As String
@@ -200,7 +209,7 @@ Namespace Global.Microsoft.Office.Interop.Excel
                 For k As Integer = 0 To strColors.Length - 1 Step 2
                     value = value.Replace("[" & strColors(k) & "]", "[" & strColors(k + 1) & "]")
                 Next
-                Cells.Style.NumberFormat.Format = value
+                Style.NumberFormat.Format = value
             End Set
         End Property
         Public Sub AutoFilter()

@@ -203,11 +203,13 @@ Namespace Global.System.Data.OleDb
         ''' </summary>
         Private Function Transform(ByVal objConn As OleDbConnection, ByVal m As Text.RegularExpressions.Match) As DataTable
             Dim strFrom As String = m.Groups("from").Value
-            Dim strKeys As String = m.Groups("grp").Value
-            Dim intKeys As Integer = strKeys.Split(","c).Length
+            Dim strKeyList() As String = m.Groups("grp").Value.Split(","c)
+            Dim intKeys As Integer = strKeyList.Length
+            Dim strKeys As String = String.Join(", ", strKeyList.Select(Function(k, i) k & " AS [key" & i & "]"))
+            Dim strGroup As String = m.Groups("grp").Value
             Dim objNone As New OleDbParameterCollection
-            Dim objHeads = Load(Prepare(objConn, "SELECT " & m.Groups("sel").Value & ", " & strKeys & " FROM " & strFrom & " GROUP BY " & strKeys & " ORDER BY " & strKeys, objNone))
-            Dim objCells = Load(Prepare(objConn, "SELECT " & strKeys & ", " & m.Groups("piv").Value & ", " & m.Groups("agg").Value & " FROM " & strFrom & " GROUP BY " & strKeys & ", " & m.Groups("piv").Value, objNone))
+            Dim objHeads = Load(Prepare(objConn, "SELECT " & m.Groups("sel").Value & ", " & strKeys & " FROM " & strFrom & " GROUP BY " & strGroup & " ORDER BY " & strGroup, objNone))
+            Dim objCells = Load(Prepare(objConn, "SELECT " & strKeys & ", " & m.Groups("piv").Value & ", " & m.Groups("agg").Value & " FROM " & strFrom & " GROUP BY " & strGroup & ", " & m.Groups("piv").Value, objNone))
             Dim intHeads As Integer = objHeads.Columns.Count - intKeys
             Dim KeyOf = Function(r As DataRow, intFirst As Integer) String.Join(ChrW(0), Enumerable.Range(intFirst, intKeys).Select(Function(k) r(k).ToString))
             Dim objTable As New DataTable

@@ -51,7 +51,7 @@ Friend Module Driver
                     Dim objMsg = objForm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                     Dim objOwner = objForm.GetType.GetField("owner", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                     If (objMsg Is Nothing AndAlso objOwner Is Nothing) OrElse objForm.DialogResult <> DialogResult.None Then Continue For
-                    Dim strButton As String = strButtons(objTexts.Count)
+                    Dim strButton As String = If(objTexts.Count < strButtons.Length, strButtons(objTexts.Count), "OK")
                     If objMsg IsNot Nothing Then
                         objTexts.Add(CStr(objMsg.GetValue(objForm)))
                     Else
@@ -62,7 +62,8 @@ Friend Module Driver
                             strButton = "OK"
                         End If
                     End If
-                    objForm.Controls.OfType(Of Button).First(Function(b) b.Text = strButton).PerformClick()
+                    Dim objButtons = objForm.Controls.OfType(Of Button)
+                    Call If(objButtons.FirstOrDefault(Function(b) b.Text = strButton), objButtons.First).PerformClick()
                     Exit For
                 Next
             End Sub
@@ -73,6 +74,13 @@ Friend Module Driver
             objTimer.Stop()
         End Try
         Return objTexts
+    End Function
+
+    'a value as the tests compare it
+    Friend Function Cell(objValue As Object) As String
+        If TypeOf objValue Is Date Then Return CDate(objValue).ToString("yyyy\/MM\/dd")
+        If TypeOf objValue Is Double Then Return CDbl(objValue).ToString("0.###")
+        Return If(IsDBNull(objValue), "", objValue.ToString)
     End Function
 
     'the rows of a query on the program's database
