@@ -212,8 +212,10 @@ Namespace Global.Microsoft.Office.Interop.Excel
                 Style.NumberFormat.Format = value
             End Set
         End Property
+        'as in Excel, a filter on one row takes in the rows of data under it
         Public Sub AutoFilter()
-            Cells.SetAutoFilter()
+            Dim intLast As Integer = If(Cells.RowCount = 1, Sheet.Sheet.LastRowUsed.RowNumber, Cells.LastRow.RowNumber)
+            Sheet.Sheet.Range(Cells.FirstRow.RowNumber, Cells.FirstColumn.ColumnNumber, intLast, Cells.LastColumn.ColumnNumber).SetAutoFilter()
         End Sub
     End Class
 
