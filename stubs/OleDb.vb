@@ -5,7 +5,8 @@
 '* and hand the work on to SQLite (Mono.Data.Sqlite) on the file that the
 '* connection string's Data Source names. They turn the parts of Jet's SQL that the
 '* program uses and SQLite lacks into SQLite's: #yyyy/MM/dd# date literals,
-'* TRANSFORM ... PIVOT crosstabs, and dates stored and compared as
+'* TRANSFORM ... PIVOT crosstabs, and dates (Date parameters, date literals and
+'* 'yyyy/MM/dd HH:mm:ss' text, which Jet stores as a date) stored and compared as
 '* 'yyyy-MM-dd HH:mm:ss' and read back as Date.
 '**********************************************************************************
 Namespace Global.System.Data.OleDb

@@ -1,5 +1,4 @@
 'The database's jobs: connecting, the import, and the two reports' grids.
-Imports zaldeTro
 
 Public Class DatabaseTests
     Friend Const GB As Double = 1024.0 * 1024 * 1024

@@ -1,6 +1,5 @@
 'Test helpers: a fresh machine for the program, its start as the program makes it, and
 'answers to the message boxes and dialogs that it shows.
-Imports zaldeTro
 
 Friend Module Driver
     Friend ReadOnly AppPath As String = basComm.pGetAppPath()

@@ -1,6 +1,4 @@
 'The Excel jobs: the two workbooks on the desktop, replacing one, opening it, and the stop button.
-Imports zaldeTro
-Imports ClosedXML.Excel
 
 Public Class ExcelTests
     Public Sub New()

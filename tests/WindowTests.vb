@@ -1,5 +1,4 @@
 'The window's jobs: start, close and start again, the folder box, Explorer, the drive checks.
-Imports zaldeTro
 
 Public Class WindowTests
     Public Sub New()
