@@ -186,7 +186,7 @@ Namespace Global.System.Data.OleDb
                     End While
                 End Using
             End Using
-            '列の型は最初の値の型（Max(日付)など、宣言された型のない列）
+            'a column takes the type of its first value (Max(日付) and other columns with no declared type)
             For i As Integer = 0 To objTable.Columns.Count - 1
                 Dim intCol As Integer = i
                 Dim objFirst = objRows.Select(Function(r) r(intCol)).FirstOrDefault(Function(v) v IsNot Nothing AndAlso Not IsDBNull(v))
