@@ -25,8 +25,9 @@ Public Class frmDiskPutReports
         Call basCommForm.pGetSaveFormSetting(eGetSave.eSave, Me, True, False, True, False, False, False, False, False)              'フォーム情報
 
         ' This saves the folder, report title, last import time and drive-only checkbox for the
-        ' next start.
-        Call GetSaveFormSetting(eGetSave.eSave) 'フォーム情報
+        ' next start. They are read only after the database connects, when the report list is
+        ' filled, so after a failed start the saved ones are kept.
+        If CmbExcelTitle.Items.Count > 0 Then Call GetSaveFormSetting(eGetSave.eSave) 'フォーム情報
         Call GetSaveDriveCheck(eGetSave.eSave)
     End Sub
 
@@ -122,7 +123,7 @@ Public Class frmDiskPutReports
         If strFolder.Length = 0 Then
             strFolder = pGetAppPath()
         End If
-        Dim strNewFolder As String = pOpenFolderDialog("フォルダを選択して下さい.", "", False)
+        Dim strNewFolder As String = pOpenFolderDialog("フォルダを選択して下さい.", strFolder, False)
         If strNewFolder.Length = 0 Then
         Else
             TxtFolder.Text = strNewFolder
@@ -766,6 +767,7 @@ Public Class frmDiskPutReports
             strErrMsg &= vbCrLf & "のエラーがありました."
             Call MessageBox.Show(Me, strErrMsg, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Finally
+            If objFile IsNot Nothing Then objFile.Close()
             objCmd.Dispose()
         End Try
         '2014/04/08
@@ -999,9 +1001,9 @@ Public Class frmDiskPutReports
             strDB = strDB & ", t.容量 "
             strDB = strDB & ", t.空き容量 / (1024*1024*1024) as  [空き容量(GB)] "
             strDB = strDB & ", t.容量     / (1024*1024*1024) as  [容量(GB)]  "
-            ' This is free space divided by capacity, times 100. For example, 100 GB free of 400
-            ' GB gives 25.
-            strDB = strDB & ", (t.空き容量 / t.容量) * 100   as  [使用率(%)]  "
+            ' This is used space divided by capacity, times 100. For example, 100 GB free of 400
+            ' GB gives 75.
+            strDB = strDB & ", ((t.容量 - t.空き容量) / t.容量) * 100   as  [使用率(%)]  "
             strDB = strDB & " FROM 調査履歴 as t"
             If ChkPutDrive.Checked Then
                 strDB = strDB & " WHERE t.[ドライブ名] IN ("

@@ -130,7 +130,7 @@ Public Class DatabaseTests
         Assert.Equal({"Excel出力をしますか?"}, Report(f, "明細(全て)", objGrid))
         Assert.Equal(6, objGrid.Count)
         Assert.Equal("コンピュータ名|日付|年月|ドライブ名|タイプ|空き容量|容量|空き容量(GB)|容量(GB)|使用率(%)", objGrid(0))
-        Assert.Contains("PC01|" & Day(0, 2) & "|" & YM(0) & "|C|NTFS|" & 90 * GB & "|" & 500 * GB & "|90|500|18", objGrid)
+        Assert.Contains("PC01|" & Day(0, 2) & "|" & YM(0) & "|C|NTFS|" & 90 * GB & "|" & 500 * GB & "|90|500|82", objGrid)
         f.Close()
     End Sub
 
