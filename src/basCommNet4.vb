@@ -1,5 +1,4 @@
 Imports System.Net
-Imports System.Net.Sockets
 
 Module basCommNet4
     'Sleep with DoEvents

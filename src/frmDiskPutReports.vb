@@ -380,18 +380,14 @@ Public Class frmDiskPutReports
     End Sub
     Private Sub GetSaveFormSetting(bolGet As eGetSave)
         Dim strPath As String = pGetPath2NasubyAppSettingExeRoute()
-        Dim objFreeFile As Integer
         Dim strFile As String
         Dim strBuffer As String
         Dim intPos As Integer = 0
         Dim strKey As String
         Dim strValue As String = ""
-        Dim lngValue As Double = 0
         Dim bolValue As Boolean = False
 
         '処理対象フォルダ
-        objFreeFile = FreeFile()
-
         strFile = pAdd_PathFile(strPath, pGetApp2RouteExecuteName() & "_" & Name & ".ini")
 
 
@@ -418,7 +414,6 @@ Public Class frmDiskPutReports
                             Else
                                 bolValue = False
                             End If
-                            lngValue = pIn2Number(strValue)
                             Select Case strKey
                                 Case "FOLDER_NAME:"
                                     Me.TxtFolder.Text = strValue
@@ -587,7 +582,7 @@ Public Class frmDiskPutReports
         Dim strSpritBuffers() As String = Nothing
         Dim strFILE As String = ""
         Dim strCompuerName As String = ""
-        Dim intUp = 0
+        Dim intUp As Integer = 0
         Dim dtKeyYMD As Date = Nothing      'キー：年月日
         Dim lngYM As Long = 0
         '調査履歴
@@ -971,7 +966,6 @@ Public Class frmDiskPutReports
         Dim rRet As eRetCode = eRetCode.failed
         Dim strDB As String = ""
         Dim objCmd As New System.Data.OleDb.OleDbCommand
-        Dim objRd As System.Data.OleDb.OleDbDataReader = Nothing
         Dim objAdp As System.Data.OleDb.OleDbDataAdapter = Nothing
         Dim objDt As New System.Data.DataTable
         Dim strErrMsg As String = ""
@@ -1128,28 +1122,21 @@ Public Class frmDiskPutReports
         Dim rRet As eRetCode = eRetCode.failed
 
         Dim path_put As String = pGetPath2DeskTop()
-        Dim strExcelFile As String = CmbExcelTitle.Text & ".xlsx"
+        Dim strExcelFile As String
         Dim bolPut As Boolean = False
 
-        Dim path_file As String = ""
         Dim strMessage As String = ""
-        Dim intRet As MsgBoxResult
-        Dim bolDisp As Boolean = False
         Dim bolRegist As Boolean = False
         Dim objExcel As Microsoft.Office.Interop.Excel.Application = Nothing
-        Dim objBook As Microsoft.Office.Interop.Excel.Workbook = Nothing
         Dim objWorksheet As Microsoft.Office.Interop.Excel.Worksheet = Nothing
         Dim i As Integer = 0
         Dim k As Integer = 2
         Dim j As Integer = 0
         Dim sglBuffer1 As Single = 0
-        Dim sglBuffer2 As Single = 0
         Dim objStr() As Object = Nothing
         Dim intGridCol As Integer = objGrid.ColumnCount
         Dim cThruCol As String = pGetExcelColNo2ColName(intGridCol)
-        Dim strPath As String = ""
-        ' This overrides the name set at declaration. The workbook is always saved as
-        ' diskinfo_<report title>.xlsx on the desktop.
+        ' The workbook is always saved as diskinfo_<report title>.xlsx on the desktop.
         strExcelFile = "diskinfo_" & CmbExcelTitle.Text & ".xlsx"
         '2014/08/20
         rFile = pAdd_PathFileNet(path_put, strExcelFile)
@@ -1218,7 +1205,7 @@ Public Class frmDiskPutReports
                         ' no rows would give a sheet without headers, but the caller exports only
                         ' when rows exist.
                         If i = 0 Then
-                            objWorksheet.Cells(i + 1, j).value = pIn2String(objGrid.Columns(j - 1).HeaderText.ToString, False, "", False)
+                            objWorksheet.Cells(i + 1, j).value = pIn2String(objGrid.Columns(j - 1).HeaderText, False, "", False)
                         End If
                         objStr(j - 1) = objGrid.Item(j - 1, i).Value
                     Next
