@@ -11,8 +11,8 @@ Public Class frmDiskPutReports
     '*　定数定義
     Const mFILE_MDB As String = "zaldeTro.MDB"
     Const mPATH_MDB As String = "mdb"
-    Dim mCompuerName As String = ""
-    Dim mCompuerLogInUserName As String = ""
+    Dim mComputerName As String = ""
+    Dim mComputerLogInUserName As String = ""
 
     Const mEXCEL_月別ドライブ別 As String = "月別ドライブ別(24か月)"
     Const mEXCEL_明細 As String = "明細(全て)"
@@ -103,8 +103,8 @@ Public Class frmDiskPutReports
                 ' the saved title can only select an existing item.
                 Call GetSaveFormSetting(eGetSave.eGet) 'フォーム情報
                 '2014/08/13
-                mCompuerName = pGetComputerName()
-                mCompuerLogInUserName = pGetUserName()
+                mComputerName = pGetComputerName()
+                mComputerLogInUserName = pGetUserName()
                 'コマンドボタンの使用可／不可
                 Call basCommForm.pEnabledCommandBoutton(Me, True, False, True)
                 Call basCommForm.pShowMessageLabel(Me, lblMessage, False, "処理中です...", 3)
@@ -573,7 +573,7 @@ Public Class frmDiskPutReports
         Dim strDB As String = ""
         Dim objCmd As New System.Data.OleDb.OleDbCommand
         Dim objRd As System.Data.OleDb.OleDbDataReader = Nothing
-        Dim bolComking As Boolean = False
+        Dim bolNewRow As Boolean = False
         Dim strErrMsg As String = ""
         Dim strFLS() As String = Nothing
         Dim i As Integer = 0
@@ -581,7 +581,7 @@ Public Class frmDiskPutReports
         Dim strBuffer As String = ""
         Dim strSpritBuffers() As String = Nothing
         Dim strFILE As String = ""
-        Dim strCompuerName As String = ""
+        Dim strComputerName As String = ""
         Dim intUp As Integer = 0
         Dim dtKeyYMD As Date = Nothing      'キー：年月日
         Dim lngYM As Long = 0
@@ -618,9 +618,9 @@ Public Class frmDiskPutReports
                     ' The computer name is the file name with only the marker text removed and
                     ' trimmed. Everything else left in the name stays part of it. An empty result
                     ' falls back to this computer's name.
-                    strCompuerName = strFILE.Replace("aldafenDiskSpace", "").Trim
-                    If strCompuerName = "" Then
-                        strCompuerName = mCompuerName
+                    strComputerName = strFILE.Replace("aldafenDiskSpace", "").Trim
+                    If strComputerName = "" Then
+                        strComputerName = mComputerName
                     End If
 
                     ' The marker is searched in the full path, not just the file name, so a folder
@@ -642,7 +642,7 @@ Public Class frmDiskPutReports
                                 ' the current computer name is kept.
                                 If (strSpritBuffers.Length = 5) Or (strSpritBuffers.Length = 6) Then
                                     If strSpritBuffers.Length = 6 Then
-                                        strCompuerName = strSpritBuffers(CIDX_Computer)
+                                        strComputerName = strSpritBuffers(CIDX_Computer)
                                         CIDX_Day = 1
                                         CIDX_Drive = 2
                                         CIDX_Type = 3
@@ -668,7 +668,7 @@ Public Class frmDiskPutReports
                                         strDB = strDB & " And   t.ドライブ名     = ?"
                                         objCmd.CommandText = strDB
                                         objCmd.Parameters.Clear()
-                                        objCmd.Parameters.AddWithValue("?", strCompuerName)
+                                        objCmd.Parameters.AddWithValue("?", strComputerName)
                                         ' CDate and CDbl throw on text they cannot parse. The
                                         ' outer Catch then ends the whole import, so the remaining
                                         ' lines and files are not read. Rows already inserted
@@ -677,13 +677,13 @@ Public Class frmDiskPutReports
                                         objCmd.Parameters.AddWithValue("?", strSpritBuffers(CIDX_Drive).Trim)
                                         objRd = objCmd.ExecuteReader()
                                         If objRd.HasRows = False Then
-                                            bolComking = True
+                                            bolNewRow = True
                                         Else
-                                            bolComking = False
+                                            bolNewRow = False
                                         End If
                                         objRd.Close()
                                         '2014/08/20
-                                        If bolComking Then
+                                        If bolNewRow Then
                                             dtKeyYMD = CDate(strSpritBuffers(CIDX_Day))                     '2013/03/07
                                             ' 年月 is stored as a number in the form yyyyMM, for
                                             ' example 2014/08/20 gives 201408. The monthly
@@ -724,16 +724,16 @@ Public Class frmDiskPutReports
                                             ' text, not parameters.
                                             objCmd.CommandText = strDB
                                             objCmd.Parameters.Clear()
-                                            objCmd.Parameters.AddWithValue("?", strCompuerName)
+                                            objCmd.Parameters.AddWithValue("?", strComputerName)
                                             objCmd.Parameters.Add("?", System.Data.OleDb.OleDbType.Date).Value = dtKeyYMD
                                             objCmd.Parameters.AddWithValue("?", strSpritBuffers(CIDX_Drive).Trim)
                                             objCmd.Parameters.AddWithValue("?", strSpritBuffers(CIDX_Type).Trim)
                                             objCmd.Parameters.AddWithValue("?", CDbl(strSpritBuffers(CIDX_Free).Trim))
                                             objCmd.Parameters.AddWithValue("?", CDbl(strSpritBuffers(CIDX_Volume).Trim))
-                                            objCmd.Parameters.AddWithValue("?", mCompuerName)
-                                            objCmd.Parameters.AddWithValue("?", mCompuerName)
-                                            objCmd.Parameters.AddWithValue("?", mCompuerLogInUserName)
-                                            objCmd.Parameters.AddWithValue("?", mCompuerLogInUserName)
+                                            objCmd.Parameters.AddWithValue("?", mComputerName)
+                                            objCmd.Parameters.AddWithValue("?", mComputerName)
+                                            objCmd.Parameters.AddWithValue("?", mComputerLogInUserName)
+                                            objCmd.Parameters.AddWithValue("?", mComputerLogInUserName)
                                             objCmd.ExecuteNonQuery()
 
                                             ' The insert count decides whether lblPrevYMD is set
